@@ -203,8 +203,7 @@ namespace DataCall
 
                 if (Char.IsDigit(c))
                 {
-                    string s = String.Format("{0}", c);
-                    choice = Int32.Parse(s);
+                    choice = Int32.Parse(String.Format("{0}", c));
 
                     if ((choice < 1) || (choice > selection.Length))
                         choice = 0;
