@@ -311,9 +311,9 @@ Public Partial Class Form1
     ''' This writes to the list box directly, so it must run on the UI thread.
     ''' </summary>
     Private Sub AddToLog(ByVal msg As String)
-        Dim vIndex As Integer = listBoxLog.Items.Add(msg)
+        Dim index As Integer = listBoxLog.Items.Add(msg)
         ' Scrolls the list so the newest entry stays in view.
-        listBoxLog.TopIndex = vIndex
+        listBoxLog.TopIndex = index
     End Sub
 
     Private Sub buttonLine1Open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonLine1Open.Click
